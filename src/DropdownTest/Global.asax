@@ -1,0 +1,1 @@
+<%@ Application Inherits="DropDownTest.MvcApplication" Language="C#" %>
