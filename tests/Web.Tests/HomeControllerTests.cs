@@ -73,7 +73,7 @@ public class HomeControllerTests
     }
 
     [Fact]
-    public void UpdateCopiesTheNumbersOfAStoredIdAndKeepsItsString()
+    public void UpdateChangesOnlyTheNumbersAndOnlyOfAStoredId()
     {
         visitor.Post("_CreateTestModel", "StringProperty=a&IntProperty=1&LongProperty=2");
         var reply = visitor.Post("_UpdateTestModel", "LongId=1&StringProperty=z&IntProperty=3&LongProperty=4");
